@@ -425,7 +425,7 @@ Public Class DeveloperHelper
                             ' Distance to the camera is capped at 15 so the label stops shrinking.
                             ' The factor is 1.1 at distance 0, 0.6 at 10, and 0.35 at 15 or
                             ' beyond. The text scale passed on is half of that.
-                            size = Math.Min(15.0F, entity.Position.DistanceTo(cam_position))
+                            size = System.Math.Min(15.0F, entity.Position.DistanceTo(cam_position))
                             size = 1.1 - size / 20
                             ' Undoes the Alpha = 200 set below on whatever the ray hit in an
                             ' earlier frame. An entity only stays translucent while it is the
@@ -470,7 +470,7 @@ Public Class DeveloperHelper
                         ' Effect size follows the model's bounding diagonal. Dimensions (2, 5,
                         ' 1.5) have a length of about 5.59, which gives 1.12. Small models are
                         ' held at a minimum of 0.1.
-                        ptfx_triggerOnEntity(result.HitEntity, "scr_alien_teleport", "scr_rcbarry1", Vector3.Zero(), Vector3.Zero(), Math.Max(0.1, 0.2 * result.HitEntity.Model.GetDimensions().Length()))
+                        ptfx_triggerOnEntity(result.HitEntity, "scr_alien_teleport", "scr_rcbarry1", Vector3.Zero(), Vector3.Zero(), System.Math.Max(0.1, 0.2 * result.HitEntity.Model.GetDimensions().Length()))
                     End If
 
                     ' Stays at 200 until the ResetAlpha pass above reaches this entity in a later
