@@ -1212,7 +1212,7 @@ Public Class DeveloperHelper
                         PosOffset2d = New Vector2(0, 0.32)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmpText = "BulletproofTyres: " & [Function].Call(Of Boolean)(Hash.GET_VEHICLE_TYRES_CAN_BURST, vehicleTarget)
+                        tmpText = "BulletproofTyres: " & Not [Function].Call(Of Boolean)(Hash.GET_VEHICLE_TYRES_CAN_BURST, vehicleTarget)
                         PosOffset2d = New Vector2(0, 0.34)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 

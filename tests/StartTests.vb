@@ -148,11 +148,11 @@ Public Class StartTests
                               "set 3 PlateType 2|set 3 CanTyresBurst False|mod 3 0 4|toggle 3 18 on|variation 3 23 on|" & SelectItem(4) & "camera 0 0 1|frame|")
         Dim modded = Frame(output, 6)
         For Each row In {"Zentorno", "PrimaryColor: 12", "CustomPrimaryColor(RGB): 255, 0, 10", "PlateType: 2", "PlateNumber: DEV 123", "Spoiler: 4", "FrontBumper: -1", "Turbo: True",
-                         "XenonHeadlights: False", "FrontTireVariation: True", "BackTireVariation: False"}
+                         "XenonHeadlights: False", "BulletproofTyres: True", "FrontTireVariation: True", "BackTireVariation: False"}
             Assert.Contains("""" & row & """", modded)
         Next
         Dim stock = Frame(output, 7)
-        For Each row In {"Adder", "PrimaryColor: 0", "PlateNumber: ", "Spoiler: -1", "Turbo: False", "FrontTireVariation: False"}
+        For Each row In {"Adder", "PrimaryColor: 0", "PlateNumber: ", "Spoiler: -1", "Turbo: False", "BulletproofTyres: False", "FrontTireVariation: False"}
             Assert.Contains("""" & row & """", stock)
         Next
     End Sub
