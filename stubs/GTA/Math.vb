@@ -45,11 +45,11 @@ Namespace GTA.Math
             Return If(length = 0, Zero, vector * (1 / length))
         End Function
 
-        Public Shared Function Dot(ByVal a As Vector3, ByVal b As Vector3) As Single
+        Friend Shared Function Dot(ByVal a As Vector3, ByVal b As Vector3) As Single
             Return a.X * b.X + a.Y * b.Y + a.Z * b.Z
         End Function
 
-        Public Shared Function Cross(ByVal a As Vector3, ByVal b As Vector3) As Vector3
+        Friend Shared Function Cross(ByVal a As Vector3, ByVal b As Vector3) As Vector3
             Return New Vector3(a.Y * b.Z - a.Z * b.Y, a.Z * b.X - a.X * b.Z, a.X * b.Y - a.Y * b.X)
         End Function
 

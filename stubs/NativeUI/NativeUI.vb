@@ -12,12 +12,11 @@ Namespace NativeUI
         End Enum
 
         Public ReadOnly Property Text As String
-        Public ReadOnly Property Description As String
         Public ReadOnly Property RightBadge As BadgeStyle
 
+        ''' <summary>The description is not drawn.</summary>
         Public Sub New(ByVal text As String, ByVal description As String)
             Me.Text = text
-            Me.Description = description
         End Sub
 
         Public Sub SetRightBadge(ByVal badge As BadgeStyle)
@@ -35,7 +34,7 @@ Namespace NativeUI
 
         Public ReadOnly MenuItems As New List(Of UIMenuItem)
         Public Property Visible As Boolean
-        Public Property CurrentSelection As Integer
+        Private CurrentSelection As Integer
         Private ReadOnly Title, Subtitle As String
         Private ReadOnly Offset As Point
         Private Banner As UIResRectangle
