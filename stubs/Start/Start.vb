@@ -43,16 +43,14 @@ Module Start
             Case "street" : World.Streets.Add(Area(words))
             Case "label" : World.Labels(words(1)) = Rest(words, 2)
             Case "ped", "vehicle", "object"
-                Dim model = New Model(words(1), Vector(words, 6))
-                Dim entity = If(words(0) = "ped", New Ped(model, Vector(words, 2), Number(words(5))),
-                             If(words(0) = "vehicle", New Vehicle(model, Vector(words, 2), Number(words(5))), New Entity(model, Vector(words, 2), Number(words(5)))))
+                Dim model = New Model(words(1), Vector(words, 6)), position = Vector(words, 2), heading = Number(words(5))
+                Dim entity = If(words(0) = "ped", New Ped(model, position, heading), If(words(0) = "vehicle", New Vehicle(model, position, heading), New Entity(model, position, heading)))
                 Console.WriteLine(entity)
-            Case "component"
-                CType(Find(words(1)), Ped).Components(words(2), 0) = words(3)
-                CType(Find(words(1)), Ped).Components(words(2), 1) = words(4)
-            Case "prop"
-                CType(Find(words(1)), Ped).Props(words(2), 0) = words(3)
-                CType(Find(words(1)), Ped).Props(words(2), 1) = words(4)
+            Case "component", "prop"
+                Dim ped = CType(Find(words(1)), Ped)
+                Dim slots = If(words(0) = "component", ped.Components, ped.Props)
+                slots(words(2), 0) = words(3)
+                slots(words(2), 1) = words(4)
             Case "set"
                 Dim field = GetType(Vehicle).GetField(words(2))
                 Dim text = Rest(words, 3), value As Object = text
