@@ -26,6 +26,11 @@ Public Class StartTests
         Return output.Substring(from, If([to] < 0, output.Length, [to]) - from)
     End Function
 
+    ''' <summary>How many of what a frame printed start with the prefix.</summary>
+    Private Shared Function CountLines(ByVal frame As String, ByVal prefix As String) As Integer
+        Return frame.Split(vbLf).Count(Function(line) line.StartsWith(prefix))
+    End Function
+
     ''' <summary>
     ''' Opens the menu, moves down from the item selected last and selects: downs + 2 frames.
     ''' </summary>
@@ -98,7 +103,7 @@ Public Class StartTests
         Assert.Contains("""Hash: 587703123 Model: A_M_Y_Hipster_01""", labels)
         Assert.Contains("Model: NULL""", labels)
         Assert.DoesNotContain("Taxi", output)
-        Assert.Equal(4, labels.Split(vbLf).Count(Function(line) line.StartsWith("  text ""V"" at 0.5,")))
+        Assert.Equal(4, CountLines(labels, "  text ""V"" at 0.5,"))
         Assert.Contains("""-1216765807   Distance: 22.36208""", labels)
         Assert.Contains("effect scr_alien_teleport (scr_rcbarry1) on vehicle 2 adder", Frame(output, 5))
         Assert.DoesNotContain("effect", Frame(output, 6))
@@ -114,7 +119,7 @@ Public Class StartTests
         Assert.Contains("""Vehicle"" at 0.5,0.52 ", vehicle)
         Assert.Contains("""Model Hash: -1216765807""", vehicle)
         Assert.Contains("""Entity Pos: X:0 Y:10 Z:0.75""", vehicle)
-        Assert.Equal(20, vehicle.Split(vbLf).Count(Function(line) line.StartsWith("  line ")))
+        Assert.Equal(20, CountLines(vehicle, "  line "))
         Assert.Contains("line -2.5,9,1.5 -> -2.5,11,1.5 colour 255,255,255,255", vehicle)
         Assert.Contains("line 0,10,0.75 -> 2.5,9,0 colour", vehicle)
         Assert.Contains("""Hit coord. Pos: X:0 Y:9 Z:1"" at 0.5,0.64 ", vehicle)
@@ -137,7 +142,7 @@ Public Class StartTests
         Assert.Contains("""Torso2: 11,7,2""", ped)
         Assert.Contains("""Hats: 0,5,1""", ped)
         Assert.Contains("""Glasses: 1,-1,-1""", ped)
-        Assert.Equal(20, ped.Split(vbLf).Count(Function(line) line.StartsWith("  line ")))
+        Assert.Equal(20, CountLines(ped, "  line "))
         Assert.DoesNotContain("Face:", Frame(output, 6))
         Assert.DoesNotContain(" line ", Frame(output, 6))
     End Sub
