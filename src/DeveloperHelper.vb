@@ -474,8 +474,9 @@ Public Class DeveloperHelper
                     End If
 
                     ' Stays at 200 until the ResetAlpha pass above reaches this entity in a later
-                    ' frame.
+                    ' frame, or until the overlay is turned off.
                     result.HitEntity.Alpha = 200
+                    TranslucentTarget = result.HitEntity
 
 
                 End If
@@ -483,8 +484,17 @@ Public Class DeveloperHelper
             Catch ex As Exception
 
             End Try
+        ElseIf TranslucentTarget IsNot Nothing Then
+            ' The ResetAlpha pass stops with the overlay, so the last target is reset here.
+            TranslucentTarget.ResetAlpha()
+            TranslucentTarget = Nothing
         End If
     End Sub
+
+    ''' <summary>
+    ''' The last target made translucent, reset once the overlay is turned off.
+    ''' </summary>
+    Public Shared TranslucentTarget As Entity
 
     ''' <summary>
     ''' Starts at load time, so the first particle trigger can come 250 ms after the script starts.

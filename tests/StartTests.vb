@@ -97,7 +97,7 @@ Public Class StartTests
     <Fact>
     Public Sub ModelHashes_LabelsEntitiesOnScreenAndMarksTheTargetWithAlphaAndAnEffectAtMostEvery250ms()
         Dim output = RunStart("player -20 0 1|camera 0 0 2|turn -5 0 0|vehicle adder 0 10 0.75 0 2 5 1.5|ped a_m_y_hipster_01 -3 12 0.9 0 0.6 0.6 1.8|object prop_box 3 12 0.5 0 1 1 1|vehicle taxi 0 -10 0.75 0 2 5 1.5|" &
-                              SelectItem(1) & "wait 300|frame|wait 300|frame|frame|list|turn 0 0 12|frame|list|")
+                              SelectItem(1) & "wait 300|frame|wait 300|frame|frame|list|turn 0 0 12|frame|list|turn -5 0 0|press F7|frame|press Enter|frame|list|")
         Dim labels = Frame(output, 3)
         Assert.Contains("""Hash: -1216765807 Model: Adder""", labels)
         Assert.Contains("""Hash: 587703123 Model: A_M_Y_Hipster_01""", labels)
@@ -110,6 +110,8 @@ Public Class StartTests
         Assert.Contains("vehicle 2 adder at X:0 Y:10 Z:0.75 heading 0 alpha 200", Frame(output, 6))
         Assert.DoesNotContain("""V""", Frame(output, 7))
         Assert.Contains("vehicle 2 adder at X:0 Y:10 Z:0.75 heading 0 alpha 255", Frame(output, 7))
+        Assert.Contains("  text ""V"" at 0.5,", Frame(output, 8))
+        Assert.Contains("vehicle 2 adder at X:0 Y:10 Z:0.75 heading 0 alpha 255", Frame(output, 9))
     End Sub
 
     <Fact>
