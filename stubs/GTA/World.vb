@@ -135,7 +135,8 @@ Namespace GTA
         Public Shared ReadOnly Entities As New List(Of Entity)
         Public Shared ReadOnly Zones As New List(Of KeyValuePair(Of String, RectangleF))
         Public Shared ReadOnly Streets As New List(Of KeyValuePair(Of String, RectangleF))
-        Public Shared ReadOnly Labels As New Dictionary(Of String, String)
+        ''' <summary>Label texts; the game finds a label whatever its case.</summary>
+        Public Shared ReadOnly Labels As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
 
         Public Shared Function GetNearbyEntities(ByVal position As Vector3, ByVal radius As Single) As Entity()
             Return Entities.Where(Function(e) e.Position.DistanceTo(position) <= radius).ToArray()
