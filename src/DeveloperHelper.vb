@@ -810,88 +810,88 @@ Public Class DeveloperHelper
                         Dim textures As Integer = [Function].Call(Of Integer)(Hash.GET_PED_DRAWABLE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_TEXTURES)
                         Dim torso2 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_DRAWABLE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_TORSO2)
 
-                        Dim face2 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_FACE)
-                        Dim head2 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_HEAD)
-                        Dim hair2 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_HAIR)
-                        Dim torso22 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_TORSO)
-                        Dim legs2 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_LEGS)
-                        Dim hands2 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_HANDS)
-                        Dim feet2 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_FEET)
-                        Dim eyes2 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_EYES)
-                        Dim acce2 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_ACCESSORIES)
-                        Dim task2 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_TASKS)
-                        Dim textures2 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_TEXTURES)
-                        Dim torso23 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_TORSO2)
+                        Dim faceTexture As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_FACE)
+                        Dim headTexture As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_HEAD)
+                        Dim hairTexture As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_HAIR)
+                        Dim torsoTexture As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_TORSO)
+                        Dim legsTexture As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_LEGS)
+                        Dim handsTexture As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_HANDS)
+                        Dim feetTexture As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_FEET)
+                        Dim eyesTexture As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_EYES)
+                        Dim acceTexture As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_ACCESSORIES)
+                        Dim taskTexture As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_TASKS)
+                        Dim texturesTexture As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_TEXTURES)
+                        Dim torso2Texture As Integer = [Function].Call(Of Integer)(Hash.GET_PED_TEXTURE_VARIATION, targetPos.HitEntity, PedComponentsVars.COMPONET_TORSO2)
 
                         ' GET_PED_PROP_INDEX returns -1 when no prop is worn in that slot.
                         Dim hats As Integer = [Function].Call(Of Integer)(Hash.GET_PED_PROP_INDEX, targetPos.HitEntity, PedPropsVars.PROP_HATS)
                         Dim glasses As Integer = [Function].Call(Of Integer)(Hash.GET_PED_PROP_INDEX, targetPos.HitEntity, PedPropsVars.PROP_GLASSES)
                         Dim ears As Integer = [Function].Call(Of Integer)(Hash.GET_PED_PROP_INDEX, targetPos.HitEntity, PedPropsVars.PROP_EARS)
 
-                        Dim hats2 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_PROP_TEXTURE_INDEX, targetPos.HitEntity, PedPropsVars.PROP_HATS)
-                        Dim glasses2 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_PROP_TEXTURE_INDEX, targetPos.HitEntity, PedPropsVars.PROP_GLASSES)
-                        Dim ears2 As Integer = [Function].Call(Of Integer)(Hash.GET_PED_PROP_TEXTURE_INDEX, targetPos.HitEntity, PedPropsVars.PROP_EARS)
+                        Dim hatsTexture As Integer = [Function].Call(Of Integer)(Hash.GET_PED_PROP_TEXTURE_INDEX, targetPos.HitEntity, PedPropsVars.PROP_HATS)
+                        Dim glassesTexture As Integer = [Function].Call(Of Integer)(Hash.GET_PED_PROP_TEXTURE_INDEX, targetPos.HitEntity, PedPropsVars.PROP_GLASSES)
+                        Dim earsTexture As Integer = [Function].Call(Of Integer)(Hash.GET_PED_PROP_TEXTURE_INDEX, targetPos.HitEntity, PedPropsVars.PROP_EARS)
 
 
                         ' Each row shows the component id, then the drawable index, then the
                         ' texture index.
-                        Dim tmpText = "Face: 0, " & face & "," & face2
+                        Dim tmpText = "Face: 0, " & face & "," & faceTexture
                         PosOffset2d = New Vector2(0, 0.04)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmpText = "Head: 1," & head & "," & head2
+                        tmpText = "Head: 1," & head & "," & headTexture
                         PosOffset2d = New Vector2(0, 0.06)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmpText = "Hair: 2," & hair & "," & hair2
+                        tmpText = "Hair: 2," & hair & "," & hairTexture
                         PosOffset2d = New Vector2(0, 0.08)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmpText = "Torso: 3," & torso & "," & torso22
+                        tmpText = "Torso: 3," & torso & "," & torsoTexture
                         PosOffset2d = New Vector2(0, 0.1)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmpText = "Legs: 4," & legs & "," & legs2
+                        tmpText = "Legs: 4," & legs & "," & legsTexture
                         PosOffset2d = New Vector2(0, 0.12)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmpText = "Hands: 5," & hands & "," & hands2
+                        tmpText = "Hands: 5," & hands & "," & handsTexture
                         PosOffset2d = New Vector2(0, 0.14)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmpText = "Feet: 6," & feet & "," & feet2
+                        tmpText = "Feet: 6," & feet & "," & feetTexture
                         PosOffset2d = New Vector2(0, 0.16)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmpText = "Eyes: 7," & eyes & "," & eyes2
+                        tmpText = "Eyes: 7," & eyes & "," & eyesTexture
                         PosOffset2d = New Vector2(0, 0.18)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmpText = "Accessories: 8," & acce & "," & acce2
+                        tmpText = "Accessories: 8," & acce & "," & acceTexture
                         PosOffset2d = New Vector2(0, 0.2)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmpText = "Task: 9," & task & "," & task2
+                        tmpText = "Task: 9," & task & "," & taskTexture
                         PosOffset2d = New Vector2(0, 0.22)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmpText = "Textures: 10," & textures & "," & textures2
+                        tmpText = "Textures: 10," & textures & "," & texturesTexture
                         PosOffset2d = New Vector2(0, 0.24)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmpText = "Torso2: 11," & torso2 & "," & torso23
+                        tmpText = "Torso2: 11," & torso2 & "," & torso2Texture
                         PosOffset2d = New Vector2(0, 0.26)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmpText = "Hats: 0," & hats & "," & hats2
+                        tmpText = "Hats: 0," & hats & "," & hatsTexture
                         PosOffset2d = New Vector2(0, 0.28)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmpText = "Glasses: 1," & glasses & "," & glasses2
+                        tmpText = "Glasses: 1," & glasses & "," & glassesTexture
                         PosOffset2d = New Vector2(0, 0.3)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmpText = "Earrings: 2," & ears & "," & ears2
+                        tmpText = "Earrings: 2," & ears & "," & earsTexture
                         PosOffset2d = New Vector2(0, 0.32)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
