@@ -264,10 +264,7 @@ Public Class DeveloperHelper
         End If
 
         ' Sentinel for a point the native could not project.
-        Dim result2 As New Vector2
-        result2.X = -1
-        result2.Y = -1
-        Return result2
+        Return New Vector2(-1, -1)
     End Function
 
     ''' <summary>
@@ -520,7 +517,7 @@ Public Class DeveloperHelper
         ' up to 0.4 still leave it off screen.
         Dim coordScreen As Vector2 = Convert3dTo2d(pos) + pos2dOffset
         If (aColor = Nothing) Then aColor = Drawing.Color.White
-        DrawTextOnEntity(sText, coordScreen.X, coordScreen.Y, aColor, bCentered, bDropShadow, sizeCoef, CType(font, Short))
+        DrawTextOnEntity(sText, coordScreen.X, coordScreen.Y, aColor, bCentered, bDropShadow, sizeCoef, font)
     End Sub
 
     Public Shared Function IsPed(ByVal e As Entity) As Boolean
@@ -726,12 +723,9 @@ Public Class DeveloperHelper
 
             If (targetPos.DitHitEntity = True) Then
                 Dim entTarget = targetPos.HitEntity
-                Dim PosOffset2d As Vector2
-                Dim aColor As Color
 
-                ' PosOffset2d and aColor keep their defaults: no offset, and an empty color that
-                ' Draw3DText turns into white.
-                Draw3DText("Target to Remove", entTarget.Position + Vector3.WorldUp * 1.5, PosOffset2d, aColor, True, True, 0.5)
+                ' No offset, and an empty color that Draw3DText turns into white.
+                Draw3DText("Target to Remove", entTarget.Position + Vector3.WorldUp * 1.5, Nothing, Nothing, True, True, 0.5)
 
                 Draw3DLine(entTarget.Position + Vector3.WorldUp * 0.1, entTarget.Position + Vector3.WorldUp * 1.4)
 
@@ -781,7 +775,6 @@ Public Class DeveloperHelper
 
 
                 Dim PosOffset2d As Vector2
-                Dim tmp As Double = 0
 
                 If (targetPos.DitHitEntity = True AndAlso Exists(targetPos.HitEntity)) Then
 
@@ -895,8 +888,6 @@ Public Class DeveloperHelper
                         PosOffset2d = New Vector2(0, 0.32)
                         Draw3DText(tmpText, targetPos.HitCoords, PosOffset2d)
 
-                        tmp = 0.1
-
                         Dim vNormal As Vector3 = Vector3.Normalize(targetPos.HitEntity.Model.GetDimensions())
                         Dim vEntBB As Vector3 = vNormal * (targetPos.HitEntity.Model.GetDimensions().Length() * resizeCoef)
 
@@ -970,10 +961,6 @@ Public Class DeveloperHelper
                         Draw3DLine(targetPos.HitEntity.Position, targetPos.HitEntity.GetOffsetInWorldCoords(vEntRelBottomH + vEntRelLeft + vEntRelBack), 255, 255, 255, 255)
 
                     End If
-
-                Else
-
-                    PosOffset2d = New Vector2(0, 0.02)
 
                 End If
 
@@ -1055,7 +1042,6 @@ Public Class DeveloperHelper
 
 
                 Dim PosOffset2d As Vector2
-                Dim tmp As Double = 0
 
                 If (targetPos.DitHitEntity = True AndAlso Exists(targetPos.HitEntity)) Then
 
@@ -1236,8 +1222,6 @@ Public Class DeveloperHelper
 
                         PosOffset2d = New Vector2(0, 0.4)
                         Draw3DText(engineText, targetPos.HitCoords, PosOffset2d)
-
-                        tmp = 0.1
 
                         Dim vNormal As Vector3 = Vector3.Normalize(targetPos.HitEntity.Model.GetDimensions())
                         Dim vEntBB As Vector3 = vNormal * (targetPos.HitEntity.Model.GetDimensions().Length() * resizeCoef)
